@@ -1,0 +1,11 @@
+''' <summary>
+''' Empty page. Loading it only renders its markup; no server logic runs.
+''' </summary>
+Public Class _Default
+    Inherits System.Web.UI.Page
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+
+    End Sub
+
+End Class
