@@ -87,6 +87,7 @@ Public Class AddYield
             ddlmaterialdept.DataSource = _list
             ddlmaterialdept.DataBind()
         Else
+            ddlmaterialdept.Items.Clear()
             ddlmaterialdept.Items.Insert(0, "-- เลือกหมวดวัตถุดิบ --")
             ddlmaterialdept.Items(0).Value = 0
         End If
@@ -100,6 +101,7 @@ Public Class AddYield
             ddlMaterial.DataSource = _list
             ddlMaterial.DataBind()
         Else
+            ddlMaterial.Items.Clear()
             ddlMaterial.Items.Insert(0, "-- เลือกวัตถุดิบ --")
             ddlMaterial.Items(0).Value = 0
         End If
@@ -114,6 +116,7 @@ Public Class AddYield
             ddlUnitName.DataSource = _list
             ddlUnitName.DataBind()
         Else
+            ddlUnitName.Items.Clear()
             ddlUnitName.Items.Insert(0, "-- เลือกหน่วยวัตถุดิบ --")
             ddlUnitName.Items(0).Value = 0
         End If
