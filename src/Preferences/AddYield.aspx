@@ -15,6 +15,7 @@
             <asp:Button ID="btnSave" runat="server" Text="Save" />
             <asp:Button ID="btnUpdate" runat="server" Text="Update" Visible="false" />
             <asp:Button ID="btnCancel" runat="server" Text="Cancel" />
+            <asp:Label ID="lbSaveResult" runat="server" ForeColor="Red" EnableViewState="false" />
         </p>
     </form>
 </body>

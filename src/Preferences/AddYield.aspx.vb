@@ -251,7 +251,9 @@ Public Class AddYield
             Else : lbReceiveValidate.Text = "ตรวจสอบค่าจำนวนรับอีกครั้ง" : Exit Sub
             End If
 
-            CreateMaterialYield(CInt(ddlMaterial.SelectedValue), receiveQty, yieldQty, CInt(ddlUnitName.SelectedValue))
+            ' A placeholder (value 0) means there is no material or no unit to save.
+            If CInt(ddlMaterial.SelectedValue) = 0 OrElse CInt(ddlUnitName.SelectedValue) = 0 Then lbSaveResult.Text = "Choose a material and a unit." : Exit Sub
+            If Not CreateMaterialYield(CInt(ddlMaterial.SelectedValue), receiveQty, yieldQty, CInt(ddlUnitName.SelectedValue)) Then lbSaveResult.Text = "The setting could not be saved." : Exit Sub
             ' Redirect(url) ends the request with ThreadAbortException. The Catch below sees it,
             ' but the redirect still goes out.
             Response.Redirect("../Preferences/ListYield.aspx")
@@ -287,7 +289,7 @@ Public Class AddYield
 
             ' Uses the locked material selection, so the row loaded in edit mode is the one
             ' changed.
-            EditMaterialYield(CInt(ddlMaterial.SelectedValue), receiveQty, yieldQty, CInt(ddlUnitName.SelectedValue))
+            If Not EditMaterialYield(CInt(ddlMaterial.SelectedValue), receiveQty, yieldQty, CInt(ddlUnitName.SelectedValue)) Then lbSaveResult.Text = "The setting could not be saved." : Exit Sub
             Response.Redirect("../Preferences/ListYield.aspx")
         Catch ex As Exception
 

@@ -26,7 +26,9 @@ Public Class ListYield
                 ShowReport()
             End If
         Catch ex As Exception
-
+            lbResultText.Text = "<tr><td colspan=""8"">The yield settings could not be read or changed.</td></tr>"
+        Finally
+            objCnn.Close()
         End Try
     End Sub
     Public Sub ShowReport()

@@ -6,6 +6,8 @@
 Public Class PagesTests
     Private Shared ReadOnly Client As New HttpClient With {.BaseAddress = New Uri("http://127.0.0.1:8080/Preferences/")}
     Private Const PorkLoinRow As String = "<td>M002</td>"
+    Private Const TooLarge As String = "10000000000000000"
+    Private Const NotSaved As String = "The setting could not be saved."
 
     Private Shared Function GetPage(ByVal url As String) As String
         Return Client.GetStringAsync(url).Result
@@ -85,6 +87,10 @@ Public Class PagesTests
         ' Its ratio to Crate is deleted.
         Assert.Equal({"Box"}, ItemsOf(html, "ddlUnitName"))
         Try
+            ' Too large for the amount column, so the insert fails and the page says so.
+            Dim failed = Post("AddYield.aspx", html, "txtYieldQty", TooLarge, "txtReceiveQty", "5", "btnSave", "Save")
+            Assert.Equal("/Preferences/AddYield.aspx", failed.Path)
+            Assert.Contains(NotSaved, failed.Html)
             Dim saved = Post("AddYield.aspx", html, "txtYieldQty", "4", "txtReceiveQty", "5", "btnSave", "Save")
             Assert.Equal("/Preferences/ListYield.aspx", saved.Path)
             Assert.Contains("<td>M003</td><td>Chicken breast</td><td style=""text-align:center;"">4.00</td>" &
@@ -115,6 +121,7 @@ Public Class PagesTests
         Assert.Contains("name=""btnUpdate""", html)
         Assert.DoesNotContain("name=""btnSave""", html)
         Try
+            Assert.Contains(NotSaved, Post(url, html, "txtYieldQty", TooLarge, "txtReceiveQty", "9", "ddlUnitName", "2", "btnUpdate", "Update").Html)
             Dim updated = Post(url, html, "txtYieldQty", "7", "txtReceiveQty", "9", "ddlUnitName", "2", "btnUpdate", "Update")
             Assert.Contains("<td>M001</td><td>Pork belly</td><td style=""text-align:center;"">7.00</td>" &
                             "<td style=""text-align:center;"">9.00</td><td>Box</td>", updated.Html)
