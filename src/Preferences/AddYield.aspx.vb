@@ -30,7 +30,7 @@ Public Class AddYield
             ' In edit mode each list is rebound for the stored parent id before its SelectedValue
             ' is set, so the stored id is among the items.
             If Request.QueryString("op") IsNot Nothing Then
-                Dim _list As New DataTable, groupId, deptId, materialId, unitId As Integer
+                Dim _list As DataTable, groupId, deptId, materialId, unitId As Integer
                 groupId = CInt(Request.QueryString("groupid"))
                 deptId = CInt(Request.QueryString("deptid"))
                 materialId = CInt(Request.QueryString("materialid"))
@@ -63,8 +63,7 @@ Public Class AddYield
     End Sub
 
     Sub ShowMaterialGroup()
-        Dim _list As New DataTable
-        _list = GetMaterialGroup()
+        Dim _list As DataTable = GetMaterialGroup()
         If _list.Rows.Count > 0 Then
             ddlmaterialgroup.DataTextField = "materialgroupname"
             ddlmaterialgroup.DataValueField = "materialgroupid"
@@ -79,8 +78,7 @@ Public Class AddYield
     End Sub
 
     Sub ShowMaterialDept(ByVal groupId As Integer)
-        Dim _list As New DataTable
-        _list = GetMaterialDept(groupId)
+        Dim _list As DataTable = GetMaterialDept(groupId)
         If _list.Rows.Count > 0 Then
             ddlmaterialdept.DataTextField = "materialdeptname"
             ddlmaterialdept.DataValueField = "materialdeptid"
@@ -93,8 +91,7 @@ Public Class AddYield
         End If
     End Sub
     Sub ShowMaterials(ByVal deptId As Integer)
-        Dim _list As New DataTable
-        _list = GetMaterials(deptId)
+        Dim _list As DataTable = GetMaterials(deptId)
         If _list.Rows.Count > 0 Then
             ddlMaterial.DataTextField = "materialname"
             ddlMaterial.DataValueField = "materialid"
@@ -108,8 +105,7 @@ Public Class AddYield
     End Sub
 
     Sub ShowUnitName(ByVal materialId As Integer)
-        Dim _list As New DataTable
-        _list = GetUnitName(materialId)
+        Dim _list As DataTable = GetUnitName(materialId)
         If _list.Rows.Count > 0 Then
             ddlUnitName.DataTextField = "unitlargename"
             ddlUnitName.DataValueField = "unitlargeid"
@@ -177,8 +173,7 @@ Public Class AddYield
     ''' </summary>
     Function CreateMaterialYield(ByVal materialId As Integer, ByVal receiveQty As Decimal, _
                                  ByVal yieldQty As Decimal, ByVal unitId As Integer) As Boolean
-        Dim qr As String = ""
-        qr = "INSERT INTO MaterialYieldSetting(MaterialID,ReceiveLargeAmount,YieldLargeAmount,MaterialUnitLargeID)VALUES(" & _
+        Dim qr As String = "INSERT INTO MaterialYieldSetting(MaterialID,ReceiveLargeAmount,YieldLargeAmount,MaterialUnitLargeID)VALUES(" & _
             materialId & "," & receiveQty & "," & yieldQty & "," & unitId & ")"
         Try : objDB.sqlExecute(qr, objCnn) : Return True
         Catch ex As Exception : Return False : End Try
@@ -189,8 +184,7 @@ Public Class AddYield
     ''' </summary>
     Function EditMaterialYield(ByVal materialId As Integer, ByVal receiveQty As Decimal, _
                                         ByVal yieldQty As Decimal, ByVal unitId As Integer) As Boolean
-        Dim qr As String = ""
-        qr = "UPDATE MaterialYieldSetting SET ReceiveLargeAmount=" & receiveQty & ",YieldLargeAmount=" & yieldQty & _
+        Dim qr As String = "UPDATE MaterialYieldSetting SET ReceiveLargeAmount=" & receiveQty & ",YieldLargeAmount=" & yieldQty & _
             ",MaterialUnitLargeID=" & unitId & " WHERE MaterialID=" & materialId
         Try : objDB.sqlExecute(qr, objCnn) : Return True
         Catch ex As Exception : Return False : End Try
@@ -200,8 +194,7 @@ Public Class AddYield
     ''' Inner joins return a row only when the group, department, setting and large unit all exist.
     ''' </summary>
     Function GetListYield(ByVal materialId As Integer) As DataTable
-        Dim qry As String = ""
-        qry = "SELECT g.MaterialGroupID,d.MaterialDeptID,m.MaterialID,m.MaterialCode,m.MaterialName, " & _
+        Dim qry As String = "SELECT g.MaterialGroupID,d.MaterialDeptID,m.MaterialID,m.MaterialCode,m.MaterialName, " & _
                 "mm.ReceiveLargeAmount,mm.YieldLargeAmount, ul.unitlargename " & _
                 " FROM materialgroup g INNER JOIN materialdept d" & _
                 " ON g.MaterialGroupID=d.MaterialGroupID INNER JOIN materials m" & _

@@ -17,8 +17,7 @@ Public Class ListYield
                 If Not Request.QueryString("op") Is Nothing Then
                     Dim materialID As Integer
                     If Integer.TryParse(Request.QueryString("MaterialID"), materialID) Then
-                        Dim strQuery As String = ""
-                        strQuery = "DELETE FROM MaterialYieldSetting WHERE MaterialID=" & materialID
+                        Dim strQuery As String = "DELETE FROM MaterialYieldSetting WHERE MaterialID=" & materialID
                         objDB.sqlExecute(strQuery, objCnn)
                     End If
                 End If
@@ -33,8 +32,7 @@ Public Class ListYield
     End Sub
     Public Sub ShowReport()
         Dim strResult As New StringBuilder
-        Dim dt As New DataTable
-        dt = GetListYield()
+        Dim dt As DataTable = GetListYield()
         If dt.Rows.Count > 0 Then
 
             For ind As Integer = 0 To dt.Rows.Count - 1
@@ -64,8 +62,7 @@ Public Class ListYield
 
     End Sub
     Function GetListYield() As DataTable
-        Dim strQuery As String = ""
-        strQuery = "SELECT " _
+        Dim strQuery As String = "SELECT " _
                  & "g.MaterialGroupID,d.MaterialDeptID,m.MaterialID,m.MaterialCode,m.MaterialName, " _
                  & "mm.ReceiveLargeAmount,mm.YieldLargeAmount,mm.MaterialUnitLargeID, ul.unitlargename  FROM materialgroup g " _
                  & "INNER JOIN materialdept d ON g.MaterialGroupID=d.MaterialGroupID " _
